@@ -2,6 +2,7 @@ Namespace ASP
 <System.Runtime.CompilerServices.CompilerGlobalScope()>
 Partial Public Class ip_printreceipt_aspx
     Inherits Global.IP_PrintReceipt
+    Implements Global.System.Web.SessionState.IRequiresSessionState
 
     Private Shared __initialized As Boolean
     Private Shared __stringResource As Object
@@ -147,7 +148,7 @@ Partial Public Class ip_printreceipt_aspx
         Me.WriteUTF8ResourceString(__w, 0, 1000, True)
         __w.Write(Global.System.Web.HttpUtility.JavaScriptStringEncode(Global.System.Convert.ToString(Me.Session("UserName"))))
         __w.Write(".toString()'.length > 0) {" & vbCrLf & "                    var userName = '")
-        __w.Write(Global.System.Web.HttpUtility.JavaScriptStringEncode(Me.Session("UserName").ToString()))
+        __w.Write(Global.System.Web.HttpUtility.JavaScriptStringEncode(Global.System.Convert.ToString(Me.Session("UserName"))))
         Me.WriteUTF8ResourceString(__w, 1000, 266, True)
         __w.Write(Global.System.Web.HttpUtility.JavaScriptStringEncode(Me.Request("callingfrom")))
         Me.WriteUTF8ResourceString(__w, 1266, 627, True)
