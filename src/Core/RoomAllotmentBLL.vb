@@ -1,0 +1,4 @@
+Namespace Datamate.Mediware.CAS.Core
+    Public Class RoomAllotmentBLL
+    End Class
+End Namespace

@@ -1,0 +1,4 @@
+Namespace Datamate.Mediware.CAS.Domain
+    Public Class Criteria
+    End Class
+End Namespace
