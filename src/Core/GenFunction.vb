@@ -33,6 +33,10 @@ Namespace Datamate.Mediware.CAS.Core
             Dim objContext As HttpContext = HttpContext.Current
             If Convert.ToString(objContext.Session("UserName")) = "" Then
                 objContext.Response.Write("Your session has expired. Please sign in again.")
+                ' Under Mono an abort caught in the page's Page_Load is at times not raised again,
+                ' and the page's markup would follow the answer.
+                objContext.Response.Flush()
+                objContext.Response.SuppressContent = True
                 objContext.Response.End()
             End If
         End Sub
