@@ -42,11 +42,13 @@ Public Class JobTests
 
     <Fact>
     Public Sub NoReceiptWithoutSignedInUser()
+        Dim printAttempts = LogLines().Count(Function(l) l.Contains("Method : PrintReceipt"))
         Using client = NewClient()
             Dim response = GetResponse(client, PrintUrl("1", ""))
             Assert.Equal("text/html", response.Content.Headers.ContentType.MediaType)
-            Assert.StartsWith("Your session has expired", response.Content.ReadAsStringAsync().Result)
+            Assert.Equal("Your session has expired. Please sign in again.", response.Content.ReadAsStringAsync().Result)
         End Using
+        Assert.Equal(printAttempts, LogLines().Count(Function(l) l.Contains("Method : PrintReceipt")))
     End Sub
 
     <Fact>

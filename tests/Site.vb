@@ -41,8 +41,10 @@ Module Site
     Function GetPdfText(client As HttpClient, url As String) As String
         Dim response = GetResponse(client, url)
         Assert.Equal("application/pdf", response.Content.Headers.ContentType.MediaType)
+        Dim pdf = response.Content.ReadAsByteArrayAsync().Result
+        Assert.EndsWith("%%EOF", Encoding.ASCII.GetString(pdf).TrimEnd())
         Dim pdfFile = Path.GetTempFileName()
-        File.WriteAllBytes(pdfFile, response.Content.ReadAsByteArrayAsync().Result)
+        File.WriteAllBytes(pdfFile, pdf)
         Dim start As New ProcessStartInfo("pdftotext", "-layout """ & pdfFile & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using process = System.Diagnostics.Process.Start(start)
             Dim text = process.StandardOutput.ReadToEnd()
