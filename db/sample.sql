@@ -7,7 +7,7 @@ INSERT INTO portal_settings VALUES ('HO01', 'PORTAL');
 
 INSERT INTO salutation VALUES (1, 'Mr.'), (2, 'Mrs');
 INSERT INTO patient VALUES
-    ('P0001', 1, 'ramesh kumar', '45Y', 'M', '12, MG Road, ', 'Bengaluru', '', '', '9845012345', 'ABCDE1234F'),
+    ('P0001', 1, 'ramesh kumar', '45Y', 'M', '12, MG Road, ', 'Indiranagar, ', 'Bengaluru ', '560038', '9845012345', 'ABCDE1234F'),
     ('P0002', 2, 'LAKSHMI devi', '38Y', 'F', '7 Lake View, ', 'Mysuru', '', '', '9900011122', 'PQRSX6789K');
 INSERT INTO doctor VALUES ('D01', 'suresh rao');
 INSERT INTO ip_admission VALUES ('IP0001', 'P0001', 'D01'), ('IP0002', 'P0002', 'D01');

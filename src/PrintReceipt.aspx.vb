@@ -106,11 +106,11 @@ Public Class IP_PrintReceipt
             End If
 
             If Not dtreceipt.Rows(0)("PTC_LOADD3").ToString() = "" Then
-                Address = dtreceipt.Rows(0)("PTC_LOADD3").ToString()
+                Address += dtreceipt.Rows(0)("PTC_LOADD3").ToString()
             End If
 
             If Not dtreceipt.Rows(0)("PTC_LOADD4").ToString() = "" Then
-                Address = dtreceipt.Rows(0)("PTC_LOADD4").ToString()
+                Address += dtreceipt.Rows(0)("PTC_LOADD4").ToString()
             End If
             If blnIsUppercase Then
                 Address = StrConv(Address, VbStrConv.Uppercase)

@@ -20,7 +20,7 @@ Public Class JobTests
         Assert.Contains("Patient: Mr.Ramesh Kumar Age/Sex: 45Y/M Patient No: P0001", text)
         Assert.Contains("Receipt No: IPR0001 Receipt Date: 25/11/2026 Time: 25/11/2026 02:30:00 PM", text)
         Assert.Contains("IP No: IP0001 Contact: 9845012345 PAN: ABCDE1234F", text)
-        Assert.Contains("Address: 12, MG Road, Bengaluru Doctor: Dr.Suresh Rao", text)
+        Assert.Contains("Address: 12, MG Road, Indiranagar, Bengaluru 560038 Doctor: Dr.Suresh Rao", text)
         Assert.Contains("Counter: IP Counter 1 Prepared By: Portal User User: anita", text)
         Assert.Contains("Remarks: Pharmacy balance", text)
         Assert.DoesNotContain("[", text)
