@@ -36,7 +36,14 @@ stop() {
     [ -f "$PG_DATA/postmaster.pid" ] && "${AS_PG[@]}" "$PG_BIN/pg_ctl" -D "$PG_DATA" -m fast -w stop >/dev/null || true
 }
 
+running() {
+    { [ -f "$RUN/fastcgi.pid" ] && kill -0 "$(cat "$RUN/fastcgi.pid")" 2>/dev/null; } ||
+        "${AS_PG[@]}" "$PG_BIN/pg_ctl" -D "$PG_DATA" status >/dev/null 2>&1
+}
+
 start() {
+    if running; then echo "the site is already running: ./site.sh stop first" >&2; exit 1; fi
+    trap stop EXIT
     mkdir -p "$RUN/nginx"
     if [ ! -f "$PG_DATA/PG_VERSION" ]; then
         mkdir -p "$PG_DATA"
@@ -91,16 +98,14 @@ case "${1:-start}" in
         stop ;;
     test)
         build
-        trap stop EXIT
         start
         SITE_URL="$URL" SITE_LOG="$ROOT/src/App_Data/ErrorLog.txt" dotnet test "$ROOT/tests/Tests.vbproj" -nologo ;;
     start)
         build
-        trap stop EXIT
         start
         echo "The site is up: $URL?slno=1&billno= (log: src/App_Data/ErrorLog.txt). Ctrl-C stops it."
         trap 'exit 0' INT TERM
-        while true; do sleep 1; done ;;
+        while kill -0 "$(cat "$RUN/fastcgi.pid" 2>/dev/null)" 2>/dev/null; do sleep 1; done ;;
     *)
         echo "usage: $0 [start|stop|test]" >&2; exit 2 ;;
 esac
