@@ -52,7 +52,7 @@ start() {
     fi
     "${AS_PG[@]}" "$PG_BIN/pg_ctl" -D "$PG_DATA" -l "$PG_DATA/server.log" -w \
         -o "-p $PG_PORT -c listen_addresses=127.0.0.1 -c unix_socket_directories=''" start >/dev/null
-    local PSQL=(psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -p "$PG_PORT" -U postgres)
+    local PSQL=(env PGOPTIONS=-cclient_min_messages=warning psql -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -p "$PG_PORT" -U postgres)
     "${PSQL[@]}" -d postgres -c "DROP DATABASE IF EXISTS hms" -c "CREATE DATABASE hms"
     for f in "$ROOT"/db/schema.sql "$ROOT"/db/sample.sql; do "${PSQL[@]}" -d hms -f "$f" >/dev/null; done
 
