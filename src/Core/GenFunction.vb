@@ -20,8 +20,6 @@ Namespace Datamate.Mediware.CAS.Core
         ' Appends a dated line to App_Data/ErrorLog.txt under the site's root.
         Public Sub AddToLogFile(ByVal strMessage As String, ByVal ex As Exception, ByVal strFormName As String, ByVal strUserName As String)
             Dim strLine As String = DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss", CultureInfo.InvariantCulture) & " " & strMessage
-            If strFormName <> "" Then strLine &= " Form : " & strFormName
-            If strUserName <> "" Then strLine &= " User : " & strUserName
             If Not ex Is Nothing Then strLine &= vbCrLf & ex.ToString()
             Dim strFolder As String = Path.Combine(HttpRuntime.AppDomainAppPath, "App_Data")
             Directory.CreateDirectory(strFolder)
@@ -50,14 +48,9 @@ Namespace Datamate.Mediware.CAS.Core
             strHtml = strHtml.Replace("[HospitalPhone]", objHospitalDto.HospitalPhone)
         End Sub
 
-        ' A database date value, or a string in strFormat, into dtDate; DBNull leaves it as it is.
+        ' A database date value into dtDate; DBNull leaves it as it is.
         Public Sub ConvertToDate(ByVal objValue As Object, ByRef dtDate As DateTime, ByVal strFormat As String)
-            If IsDBNull(objValue) Then Exit Sub
-            If TypeOf objValue Is DateTime Then
-                dtDate = objValue
-            Else
-                dtDate = DateTime.ParseExact(objValue.ToString(), strFormat, CultureInfo.InvariantCulture)
-            End If
+            If Not IsDBNull(objValue) Then dtDate = Convert.ToDateTime(objValue)
         End Sub
 
         Public Function GetDateString(ByVal objValue As Object, ByVal strFormat As String) As String

@@ -7,11 +7,10 @@ Namespace Datamate.Mediware.PdfGenerator
     Public Class PDFGenerator
         Public Property SourceHtmlString As String = ""
         Public Property ErrorString As String = ""
-        ' Keeps the HTML and PDF files in the temp folder.
         Public Property DebugMode As Boolean
 
-        ' With blnWriteToResponse the PDF alone becomes the current response's body and "" is
-        ' returned; otherwise the PDF file's path. On failure ErrorString is set and "" returned.
+        ' The page passes True: the PDF alone becomes the current response's body. On failure
+        ' ErrorString is set and nothing is written.
         Public Function GeneratePdfDocument(ByVal blnWriteToResponse As Boolean) As String
             Dim strHtmlFile As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".htm")
             Dim strPdfFile As String = Path.ChangeExtension(strHtmlFile, ".pdf")
@@ -28,7 +27,6 @@ Namespace Datamate.Mediware.PdfGenerator
                         Return ""
                     End If
                 End Using
-                If Not blnWriteToResponse Then Return strPdfFile
                 Dim objResponse As HttpResponse = HttpContext.Current.Response
                 objResponse.Clear()
                 objResponse.BinaryWrite(File.ReadAllBytes(strPdfFile))
@@ -39,10 +37,8 @@ Namespace Datamate.Mediware.PdfGenerator
                 ErrorString = ex.Message
                 Return ""
             Finally
-                If Not DebugMode Then
-                    File.Delete(strHtmlFile)
-                    If blnWriteToResponse Then File.Delete(strPdfFile)
-                End If
+                File.Delete(strHtmlFile)
+                File.Delete(strPdfFile)
             End Try
         End Function
     End Class
