@@ -26,7 +26,7 @@ Public Class IP_PrintReceipt
             If Not IsPostBack Then
                 If Request("ReqType") = "IPReceiptAPI" Then
                     Dim objGen As GenFunction = New GenFunction
-                    If objGen.GetHMACSHA256(Request("billno").ToString + Request("slno").ToString, "ElAPISession", True) = Request("Session").ToString Then
+                    If objGen.GetHMACSHA256(Request("billno").ToString + Request("slno").ToString + Request("HoCode").ToString, "ElAPISession", True) = Request("Session").ToString Then
                         Dim dt As DataTable
                         Dim objGnlSettingsBal As New PortalUserBLL
                         dt = objGnlSettingsBal.GetPortalSettings(Request("HoCode"))

@@ -32,11 +32,12 @@ Public Class JobTests
         Dim unconfigured = LogLines().Count(Function(l) l.Contains("IPReceiptAPI: Portal User is not configured"))
         Using client = NewClient()
             Assert.StartsWith("Authentication failed", GetText(client, ApiUrl("1", "", signature:="0123abcd")))
+            Assert.StartsWith("Authentication failed", GetText(client, ApiUrl("1", "").Replace("HoCode=HO01", "HoCode=HO02")))
             Dim response = GetResponse(client, ApiUrl("1", "", "HO02"))
             Assert.Equal("text/html", response.Content.Headers.ContentType.MediaType)
             Assert.Equal(200, CInt(response.StatusCode))
         End Using
-        Assert.Equal(authFailures + 1, LogLines().Count(Function(l) l.Contains("IPReceiptAPI: Authentication failed")))
+        Assert.Equal(authFailures + 2, LogLines().Count(Function(l) l.Contains("IPReceiptAPI: Authentication failed")))
         Assert.Equal(unconfigured + 1, LogLines().Count(Function(l) l.Contains("IPReceiptAPI: Portal User is not configured")))
     End Sub
 

@@ -9,11 +9,11 @@ Module Site
     ReadOnly PageUrl As String = Environment.GetEnvironmentVariable("SITE_URL")
     Public ReadOnly LogFile As String = Environment.GetEnvironmentVariable("SITE_LOG")
 
-    ' An API caller's URL: Session is the hex HMAC-SHA256 of billno & slno under the API key.
+    ' An API caller's URL: Session is the hex HMAC-SHA256 of billno, slno and HoCode under the API key.
     Function ApiUrl(slno As String, billno As String, Optional hoCode As String = "HO01", Optional signature As String = Nothing) As String
         If signature Is Nothing Then
             Using hmac As New HMACSHA256(Encoding.UTF8.GetBytes("ElAPISession"))
-                signature = BitConverter.ToString(hmac.ComputeHash(Encoding.UTF8.GetBytes(billno & slno))).Replace("-", "").ToLowerInvariant()
+                signature = BitConverter.ToString(hmac.ComputeHash(Encoding.UTF8.GetBytes(billno & slno & hoCode))).Replace("-", "").ToLowerInvariant()
             End Using
         End If
         Return PageUrl & "?ReqType=IPReceiptAPI&slno=" & slno & "&billno=" & billno & "&HoCode=" & hoCode & "&Session=" & signature
