@@ -250,7 +250,7 @@ Public Class IP_PrintReceipt
                 htmlcontent = htmlcontent.Replace("[s3]", incr)
                 htmlcontent = htmlcontent.Replace("[PaymentMode3]", "Card")
                 If Convert.ToDouble(dtreceipt.Rows(0)("IRN_REFCARD").ToString()) <> 0 Then
-                    Dim CardDate As Date = Convert.ToDateTime(dtreceipt.Rows(0)("IRD_REFCARDEXPDT")).ToString("dd/MM/yyyy")
+                    Dim CardDate As Date = Convert.ToDateTime(dtreceipt.Rows(0)("IRD_REFCARDEXPDT"))
                     htmlcontent = htmlcontent.Replace("[Date3]", CardDate.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
                     htmlcontent = htmlcontent.Replace("[Amount3]", FormatNumber(dtreceipt.Rows(0)("IRN_REFCARD").ToString(), Convert.ToInt32(decimalCount)))
                     htmlcontent = htmlcontent.Replace("[No3]", dtreceipt.Rows(0)("IRC_REFCARDNO").ToString())
