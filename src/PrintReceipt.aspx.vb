@@ -314,6 +314,7 @@ Public Class IP_PrintReceipt
         Catch ex As Exception
             objGen.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & _
                                 System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            Response.Write("Receipt could not be printed")
         End Try
     End Sub
 
