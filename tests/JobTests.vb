@@ -1,6 +1,6 @@
 Imports System.Xml.Linq
 
-' One test a job (J1 to J5).
+' One test a job.
 Public Class JobTests
 
     <Fact>
