@@ -28,8 +28,8 @@ Public Class IP_PrintReceipt
                     Dim objGen As GenFunction = New GenFunction
                     If objGen.GetHMACSHA256(Request("billno").ToString + Request("slno").ToString + Request("HoCode").ToString, "ElAPISession", True) = Request("Session").ToString Then
                         Dim dt As DataTable
-                        Dim objGnlSettingsBal As New PortalUserBLL
-                        dt = objGnlSettingsBal.GetPortalSettings(Request("HoCode"))
+                        Dim objPortalUserBLL As New PortalUserBLL
+                        dt = objPortalUserBLL.GetPortalSettings(Request("HoCode"))
                         If Not IsNothing(dt) AndAlso dt.Rows.Count > 0 Then
                             Session("HoCode") = Request("HoCode")
                             Session("UserName") = dt.Rows(0)("USC_NAME") & ""
@@ -69,17 +69,17 @@ Public Class IP_PrintReceipt
         Dim objCriteria As New Criteria
 
         Dim objGen As GenFunction
-        Dim objBridgeBll As RegistrationBLL
+        Dim objRegistrationBLL As RegistrationBLL
         Dim pancardnumber As String
         Dim strBillNumber As System.Text.StringBuilder
         Dim roombll As New RoomAllotmentBLL
         objGen = New GenFunction
         strBillNumber = New System.Text.StringBuilder
         strBillNumber.Append("")
-        Dim strReceiptCount As String = ""
+        Dim strAgeGender As String = ""
         Dim pancard As String = ""
 
-        objBridgeBll = New RegistrationBLL
+        objRegistrationBLL = New RegistrationBLL
         Try
             spTitle.InnerText = ""
             Dim strHtmlSourceFilesPath As String = Server.MapPath("~") & "\Html" & "\"
@@ -134,8 +134,8 @@ Public Class IP_PrintReceipt
                 If htmlcontent.Contains("[AgeGender]") Then
                     htmlcontent = htmlcontent.Replace("[PatientName]", _
                                                       StrConv(dtreceipt.Rows(0)("SAC_ALIAS").ToString.Replace(".", "") & "." + dtreceipt.Rows(0)("PTC_PTNAME").ToString(), VbStrConv.Uppercase))
-                    strReceiptCount = dtreceipt.Rows(0)("PTC_AGE").ToString() & "/" & dtreceipt.Rows(0)("PTC_SEX").ToString()
-                    htmlcontent = htmlcontent.Replace("[AgeGender]", StrConv(strReceiptCount, VbStrConv.Uppercase))
+                    strAgeGender = dtreceipt.Rows(0)("PTC_AGE").ToString() & "/" & dtreceipt.Rows(0)("PTC_SEX").ToString()
+                    htmlcontent = htmlcontent.Replace("[AgeGender]", StrConv(strAgeGender, VbStrConv.Uppercase))
                 Else
                     htmlcontent = htmlcontent.Replace("[PatientName]", _
                                                       StrConv(dtreceipt.Rows(0)("SAC_ALIAS").ToString.Replace(".", "") & "." + dtreceipt.Rows(0)("PTC_PTNAME").ToString(), VbStrConv.Uppercase) & "/" & dtreceipt.Rows(0)("PTC_AGE").ToString() & "/" & StrConv(dtreceipt.Rows(0)("PTC_SEX").ToString(), VbStrConv.Uppercase))
@@ -143,8 +143,8 @@ Public Class IP_PrintReceipt
             Else
                 If htmlcontent.Contains("[AgeGender]") Then
                     htmlcontent = htmlcontent.Replace("[PatientName]", dtreceipt.Rows(0)("SAC_ALIAS").ToString.Replace(".", "") & "." & StrConv(dtreceipt.Rows(0)("PTC_PTNAME").ToString(), VbStrConv.ProperCase))
-                    strReceiptCount = dtreceipt.Rows(0)("PTC_AGE").ToString() & "/" & dtreceipt.Rows(0)("PTC_SEX").ToString()
-                    htmlcontent = htmlcontent.Replace("[AgeGender]", strReceiptCount)
+                    strAgeGender = dtreceipt.Rows(0)("PTC_AGE").ToString() & "/" & dtreceipt.Rows(0)("PTC_SEX").ToString()
+                    htmlcontent = htmlcontent.Replace("[AgeGender]", strAgeGender)
                 Else
                     htmlcontent = htmlcontent.Replace("[PatientName]", dtreceipt.Rows(0)("SAC_ALIAS").ToString.Replace(".", "") & "." & StrConv(dtreceipt.Rows(0)("PTC_PTNAME").ToString(), VbStrConv.ProperCase) & "/" & dtreceipt.Rows(0)("PTC_AGE").ToString() & "/" & dtreceipt.Rows(0)("PTC_SEX").ToString())
                 End If
@@ -169,7 +169,7 @@ Public Class IP_PrintReceipt
             htmlcontent = htmlcontent.Replace("[ipno]", dtreceipt.Rows(0)("IP_NO").ToString())
             htmlcontent = htmlcontent.Replace("[contactno]", dtreceipt.Rows(0)("PTC_MOBILE").ToString())
             If htmlcontent.Contains("[PANCARD]") Then
-                pancard = objBridgeBll.GetPANCardDetails(dtreceipt.Rows(0)("PT_NO").ToString())
+                pancard = objRegistrationBLL.GetPANCardDetails(dtreceipt.Rows(0)("PT_NO").ToString())
                 htmlcontent = htmlcontent.Replace("[PANCARD]", pancard)
             End If
             If blnIsUppercase Then
