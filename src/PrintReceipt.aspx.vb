@@ -64,18 +64,9 @@ Public Class IP_PrintReceipt
     Private Sub PrintReceipt(ByVal slno As String, ByVal billno As String)
         Dim htmlcontent As String = ""
 
-        Dim objHospitalDto As New HospitalDto
-        Dim objHospitalBLL As New HospitalBLL
-        Dim objCriteria As New Criteria
-
         Dim objGen As GenFunction
         Dim objRegistrationBLL As RegistrationBLL
-        Dim pancardnumber As String
-        Dim strBillNumber As System.Text.StringBuilder
-        Dim roombll As New RoomAllotmentBLL
         objGen = New GenFunction
-        strBillNumber = New System.Text.StringBuilder
-        strBillNumber.Append("")
         Dim strAgeGender As String = ""
         Dim pancard As String = ""
 
@@ -305,7 +296,6 @@ Public Class IP_PrintReceipt
             Response.ContentType = "application/pdf"
             Response.AddHeader("content-disposition", "inline;filename=" & fileName)
             Response.Write(objPdfGenerator.GeneratePdfDocument(True))
-            Dim strError As String = objPdfGenerator.ErrorString
             If Not objPdfGenerator.ErrorString = "" Then
                 objGen.AddToLogFile("PrintReciept ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Exception Name: " & objPdfGenerator.ErrorString, Nothing, "", "")
                 objGen.AddToLogFile("PrintReciept ; Method Name : " & System.Reflection.MethodBase.GetCurrentMethod().Name & ", Html Content: " & htmlcontent, Nothing, "", "")

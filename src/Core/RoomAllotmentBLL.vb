@@ -1,4 +1,0 @@
-Namespace Datamate.Mediware.CAS.Core
-    Public Class RoomAllotmentBLL
-    End Class
-End Namespace
