@@ -14,7 +14,7 @@ Public Class IP_PrintReceipt
     Protected WithEvents PrintAreaDiv As System.Web.UI.HtmlControls.HtmlGenericControl
     Protected WithEvents form1 As System.Web.UI.HtmlControls.HtmlForm
 
-    Dim decimalCount As Decimal
+    Dim decimalCount As Integer
 
     Protected Sub Page_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         Try
@@ -22,7 +22,7 @@ Public Class IP_PrintReceipt
             Dim objHospitalBLL As New HospitalBLL
             Dim objCriteria As New Criteria
             objHospitalDto = objHospitalBLL.Retrieve(objCriteria)(0)
-            decimalCount = Convert.ToDecimal(objHospitalDto.HospitalDecimal)
+            decimalCount = objHospitalDto.HospitalDecimal
             If Not IsPostBack Then
                 If Request("ReqType") = "IPReceiptAPI" Then
                     Dim objGen As GenFunction = New GenFunction
@@ -179,9 +179,9 @@ Public Class IP_PrintReceipt
                     htmlcontent = htmlcontent.Replace("[Date1]", "")
                     htmlcontent = htmlcontent.Replace("[CardNM1]", "")
                     If Convert.ToDouble(dtreceipt.Rows(0)("IRN_AMOUNT").ToString()) <> 0 Then
-                        htmlcontent = htmlcontent.Replace("[Amount1]", FormatNumber(dtreceipt.Rows(0)("IRN_AMOUNT").ToString(), Convert.ToInt32(decimalCount)))
+                        htmlcontent = htmlcontent.Replace("[Amount1]", FormatNumber(dtreceipt.Rows(0)("IRN_AMOUNT").ToString(), decimalCount))
                     Else
-                        htmlcontent = htmlcontent.Replace("[Amount1]", FormatNumber(dtreceipt.Rows(0)("IRN_BALANCE").ToString(), Convert.ToInt32(decimalCount)))
+                        htmlcontent = htmlcontent.Replace("[Amount1]", FormatNumber(dtreceipt.Rows(0)("IRN_BALANCE").ToString(), decimalCount))
                     End If
                     incr = incr + 1
                 Else
@@ -199,7 +199,7 @@ Public Class IP_PrintReceipt
                     htmlcontent = htmlcontent.Replace("[No1]", "")
                     htmlcontent = htmlcontent.Replace("[Date1]", ReceiptDateTime.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
                     htmlcontent = htmlcontent.Replace("[CardNM1]", "")
-                    htmlcontent = htmlcontent.Replace("[Amount1]", FormatNumber(dtreceipt.Rows(0)("IRN_BALANCE").ToString(), Convert.ToInt32(decimalCount)))
+                    htmlcontent = htmlcontent.Replace("[Amount1]", FormatNumber(dtreceipt.Rows(0)("IRN_BALANCE").ToString(), decimalCount))
                     incr = incr + 1
                 Else
                     htmlcontent = htmlcontent.Replace("[s1]", "")
@@ -219,13 +219,13 @@ Public Class IP_PrintReceipt
                     Dim chequeDate1 As String = CStr(dtreceipt.Rows(0)("IRD_REFCHQDT"))
                     htmlcontent = htmlcontent.Replace("[No2]", dtreceipt.Rows(0)("IRC_REFCHQNO").ToString())
                     htmlcontent = htmlcontent.Replace("[Date2]", chequeDate1)
-                    htmlcontent = htmlcontent.Replace("[Amount2]", FormatNumber(dtreceipt.Rows(0)("IRN_REFCHEQ").ToString(), Convert.ToInt32(decimalCount)))
+                    htmlcontent = htmlcontent.Replace("[Amount2]", FormatNumber(dtreceipt.Rows(0)("IRN_REFCHEQ").ToString(), decimalCount))
                     htmlcontent = htmlcontent.Replace("[CardNM2]", dtreceipt.Rows(0)("IRC_REFBANK").ToString())
                 Else
                     Dim chequeDate As String = objGen.GetDateString(dtreceipt.Rows(0)("IRD_CHQDATE"), "dd/MM/yyyy")
                     htmlcontent = htmlcontent.Replace("[No2]", dtreceipt.Rows(0)("IRC_CHQNO").ToString())
                     htmlcontent = htmlcontent.Replace("[Date2]", chequeDate)
-                    htmlcontent = htmlcontent.Replace("[Amount2]", FormatNumber(dtreceipt.Rows(0)("IRN_CHEQUE").ToString(), Convert.ToInt32(decimalCount)))
+                    htmlcontent = htmlcontent.Replace("[Amount2]", FormatNumber(dtreceipt.Rows(0)("IRN_CHEQUE").ToString(), decimalCount))
                     htmlcontent = htmlcontent.Replace("[CardNM2]", dtreceipt.Rows(0)("IRC_BANK").ToString())
                 End If
                 incr = incr + 1
@@ -243,7 +243,7 @@ Public Class IP_PrintReceipt
                 If Convert.ToDouble(dtreceipt.Rows(0)("IRN_REFCARD").ToString()) <> 0 Then
                     Dim CardDate As Date = Convert.ToDateTime(dtreceipt.Rows(0)("IRD_REFCARDEXPDT"))
                     htmlcontent = htmlcontent.Replace("[Date3]", CardDate.ToString("dd/MM/yyyy", CultureInfo.InvariantCulture))
-                    htmlcontent = htmlcontent.Replace("[Amount3]", FormatNumber(dtreceipt.Rows(0)("IRN_REFCARD").ToString(), Convert.ToInt32(decimalCount)))
+                    htmlcontent = htmlcontent.Replace("[Amount3]", FormatNumber(dtreceipt.Rows(0)("IRN_REFCARD").ToString(), decimalCount))
                     htmlcontent = htmlcontent.Replace("[No3]", dtreceipt.Rows(0)("IRC_REFCARDNO").ToString())
                     htmlcontent = htmlcontent.Replace("[CardNM3]", dtreceipt.Rows(0)("IRC_REFCARDNAME").ToString())
 
@@ -254,7 +254,7 @@ Public Class IP_PrintReceipt
                     Else
                         htmlcontent = htmlcontent.Replace("[Date3]", "")
                     End If
-                    htmlcontent = htmlcontent.Replace("[Amount3]", FormatNumber(dtreceipt.Rows(0)("IRN_CARD").ToString(), Convert.ToInt32(decimalCount)))
+                    htmlcontent = htmlcontent.Replace("[Amount3]", FormatNumber(dtreceipt.Rows(0)("IRN_CARD").ToString(), decimalCount))
                     htmlcontent = htmlcontent.Replace("[No3]", dtreceipt.Rows(0)("IRC_CARDNO").ToString())
                     htmlcontent = htmlcontent.Replace("[CardNM3]", dtreceipt.Rows(0)("IRC_CARDNAME").ToString())
                 End If
@@ -274,7 +274,7 @@ Public Class IP_PrintReceipt
                 htmlcontent = htmlcontent.Replace("[No4]", dtreceipt.Rows(0)("IRC_NEFTREFNO").ToString())
                 htmlcontent = htmlcontent.Replace("[Date4]", NeftDate)
                 htmlcontent = htmlcontent.Replace("[CardNM4]", dtreceipt.Rows(0)("IRC_NEFTBANK").ToString())
-                htmlcontent = htmlcontent.Replace("[Amount4]", FormatNumber(dtreceipt.Rows(0)("IRN_NEFT").ToString(), Convert.ToInt32(decimalCount)))
+                htmlcontent = htmlcontent.Replace("[Amount4]", FormatNumber(dtreceipt.Rows(0)("IRN_NEFT").ToString(), decimalCount))
                 incr = incr + 1
             Else
                 htmlcontent = htmlcontent.Replace("[s4]", "")
@@ -285,9 +285,9 @@ Public Class IP_PrintReceipt
                 htmlcontent = htmlcontent.Replace("[Amount4]", "")
             End If
             Dim totalamount As Double = Convert.ToDouble(dtreceipt.Rows(0)("IRN_AMOUNT").ToString()) + Convert.ToDouble(dtreceipt.Rows(0)("IRN_CHEQUE").ToString()) + Convert.ToDouble(dtreceipt.Rows(0)("IRN_CARD").ToString()) + Convert.ToDouble(dtreceipt.Rows(0)("IRN_NEFT").ToString()) + Convert.ToDouble(dtreceipt.Rows(0)("IRN_BALANCE").ToString()) + Convert.ToDouble(dtreceipt.Rows(0)("IRN_REFCHEQ").ToString()) + Convert.ToDouble(dtreceipt.Rows(0)("IRN_REFCARD").ToString())
-            htmlcontent = htmlcontent.Replace("[TotalAmount]", FormatNumber(Convert.ToDecimal(totalamount), Convert.ToInt32(decimalCount)))
+            htmlcontent = htmlcontent.Replace("[TotalAmount]", FormatNumber(Convert.ToDecimal(totalamount), decimalCount))
             htmlcontent = htmlcontent.Replace("[Cash In Words]", GetInWords(Convert.ToDecimal(totalamount)))
-            htmlcontent = htmlcontent.Replace("[Discount]", FormatNumber(dtreceipt.Rows(0)("IRN_DISCOUNT").ToString(), Convert.ToInt32(decimalCount)))
+            htmlcontent = htmlcontent.Replace("[Discount]", FormatNumber(dtreceipt.Rows(0)("IRN_DISCOUNT").ToString(), decimalCount))
             htmlcontent = htmlcontent.Replace("[PrintDate]", System.DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt"))
             PrintAreaDiv.InnerHtml = htmlcontent
             Dim objPdfGenerator As New PDFGenerator
