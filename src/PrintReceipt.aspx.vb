@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Web.HttpServerUtility
 Imports System.Globalization
 Imports System.Web.UI.WebControls
 Imports Datamate.Mediware.CAS.Core
